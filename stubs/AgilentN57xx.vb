@@ -6,19 +6,30 @@ Namespace AgilentN57xxLib
         Public ReadOnly Property IviDCPwr As New AgilentN57xxDCPwr
         Public ReadOnly Property Identity As New AgilentN57xxIdentity
         Public ReadOnly Property Utility As AgilentN57xxUtility
+        Public Property Initialized As Boolean
+        Friend Shared Session As String
 
         Public Sub New()
             Utility = New AgilentN57xxUtility(IviDCPwr)
         End Sub
 
         Public Sub Initialize(ByVal ResourceName As String, ByVal IdQuery As Boolean, ByVal Reset As Boolean)
+            If Session = ResourceName Then Throw New Exception(ResourceName & " is in use by another session")
+            Answer(ResourceName)
+            If Reset Then Utility.Reset()
+            Session = ResourceName
+            Initialized = True
+        End Sub
+
+        Friend Shared Sub Answer(ByVal ResourceName As String)
             If ResourceName <> Environment.GetEnvironmentVariable("N57XX_RESOURCE") Then
                 Throw New Exception("No instrument answers at " & ResourceName)
             End If
-            If Reset Then Utility.Reset()
         End Sub
 
         Public Sub Close()
+            Session = Nothing
+            Initialized = False
         End Sub
     End Class
 
@@ -48,6 +59,7 @@ Namespace AgilentN57xxLib
         Public Property Enabled As Boolean Implements IIviDCPwrOutput.Enabled
 
         Public Function Measure(ByVal MeasurementType As IviDCPwrMeasurementTypeEnum) As Double Implements IIviDCPwrOutput.Measure
+            AgilentN57xx.Answer(AgilentN57xx.Session)
             Return If(Enabled, VoltageLevel, 0)
         End Function
     End Class
@@ -64,7 +76,6 @@ Namespace AgilentN57xxLib
             Armed = True
         End Sub
 
-        ' The trigger acts only while armed, and disarms the trigger system.
         Public Sub SendSoftwareTrigger()
             If Armed Then Output.VoltageLevel = Output.TriggeredVoltageLevel
             Armed = False

@@ -2,7 +2,7 @@ Public Class Module1Tests
 
     ' Runs Main as the program does. A timer on this thread ticks inside each message box's modal
     ' loop, reads the box's text and closes it; the texts come back in the order shown.
-    Private Shared Function RunMain(ByVal Resource As String) As List(Of String)
+    Private Shared Function RunMain(ByVal Resource As String, Optional ByVal ResourceAfterFirstBox As String = Nothing) As List(Of String)
         Dim Texts As New List(Of String)
         Environment.SetEnvironmentVariable("N57XX_RESOURCE", Resource)
         Using Closer As New Timer With {.Interval = 100}
@@ -12,6 +12,7 @@ Public Class Module1Tests
                         Dim TextField = Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                         Texts.Add(CStr(TextField.GetValue(Box)))
                         Box.Close()
+                        Environment.SetEnvironmentVariable("N57XX_RESOURCE", If(ResourceAfterFirstBox, Resource))
                         Exit For
                     Next
                 End Sub
@@ -36,6 +37,9 @@ Public Class Module1Tests
 
         Assert.Equal(1, Texts.Count)
         Assert.Contains("GPIB0::5::INSTR", Texts(0))
+        ' Once it stops answering after connecting, the session is closed and the next run connects.
+        Assert.Equal("No instrument answers at GPIB0::5::INSTR", RunMain("GPIB0::5::INSTR", "")(1))
+        Assert.Equal(2, RunMain("GPIB0::5::INSTR").Count)
     End Sub
 
 End Class
