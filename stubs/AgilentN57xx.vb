@@ -1,5 +1,5 @@
 ' Stand-in for the supply's IVI driver and the supply behind it: a simulated N5741A with one output.
-' It answers only at the resource that the environment variable N57XX_RESOURCE names.
+' It answers only at the resource that N57XX_RESOURCE names.
 Namespace AgilentN57xxLib
 
     Public Class AgilentN57xx
